@@ -45,7 +45,7 @@ Public Class HelpLauncherInstallerClassTests
     <Fact>
     Public Sub Commit_OpensTheHelpPageWithTheShell()
         Directory.CreateDirectory(documentationFolder)
-        File.WriteAllText(helpPage, "#!/bin/sh" & vbLf & "printf '%s' ""$0"" > '" & startedMarker & "'" & vbLf)
+        File.WriteAllText(helpPage, "#!/bin/sh" & vbLf & "printf '%s' ""$0"" > '" & startedMarker & ".tmp' && mv '" & startedMarker & ".tmp' '" & startedMarker & "'" & vbLf)
         Process.Start("chmod", "+x """ & helpPage & """").WaitForExit()
 
         Dim messages As List(Of String) = CommitAndCloseMessageBoxes()
