@@ -81,7 +81,7 @@ Public Class HelpLauncherInstallerClass
             strDocImportPath = My.Computer.FileSystem.CombinePath(GetRegUtilityFolderPath(), DOCUMENTATION_REL_PATH)
             If (strDocImportPath <> "") Then
                 strHelpFilePath = strDocImportPath + "\" + PRINTFORM_HELP_FILE_NAME
-                If ((My.Computer.FileSystem.FileExists(strHelpFilePath))) Then
+                If (My.Computer.FileSystem.FileExists(strHelpFilePath)) Then
                     ' Starting a .htm path opens it with the shell's associated program, normally
                     ' the default browser.
                     System.Diagnostics.Process.Start(strHelpFilePath)
