@@ -7,7 +7,7 @@ Imports System.Diagnostics
 Public Class HelpLauncherInstallerClass
     Inherits System.Configuration.Install.Installer
 
-    'Installer overrides dispose  to  clean up the  component list.
+    'Installer overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
         ' Managed components are released only on an explicit Dispose, not from a finalizer.
